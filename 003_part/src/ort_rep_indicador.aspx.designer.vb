@@ -100,7 +100,7 @@ Partial Public Class forms_ort_rep_indicador
     '''Auto-generated field.
     '''To modify move field declaration from designer file to code-behind file.
     '''</remarks>
-    Protected WithEvents Firma1 As Global.samm_componentes.controles_general_Firma
+    Protected WithEvents Firma1 As Global.samm_componentes.servicios_reporte_Firma
 
     '''<summary>
     '''popup1 control.

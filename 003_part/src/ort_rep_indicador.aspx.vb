@@ -115,6 +115,11 @@ Partial Class forms_ort_rep_indicador
 
    Protected Sub Page_Init(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Init
       popup = popup1
+      ' Firma1 reads these in its Load with no null check.
+      Firma1.a_dic_keyParametros = f_dic_parametros("id", "t", "con", "er")
+      Firma1.a_int_idUsuarioActual = web.f_int_usuarioActual()
+      Firma1.a_str_empresaActual = web.f_str_empresaActual()
+      Firma1.a_str_rolActual = web.f_str_rolActual()
    End Sub
 
    Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
