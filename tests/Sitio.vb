@@ -90,6 +90,7 @@ Public Class Navegador
         Respuesta = cliente.SendAsync(p_msg).Result
         Direccion = If(Respuesta.RequestMessage.RequestUri.ToString(), "")
         Pagina = WebUtility.HtmlDecode(Respuesta.Content.ReadAsStringAsync().Result)
+        IO.File.WriteAllText("/tmp/last.html", Pagina) 'DEBUG
         Return Pagina
     End Function
 
@@ -135,9 +136,9 @@ Public Class Navegador
     ''' <summary>
     ''' Signs in through the sign-in stand-in.
     ''' </summary>
-    Public Sub Ingresar(ByVal p_int_usuario As Integer, Optional ByVal p_int_rol As Integer = 2, Optional ByVal p_str_ruta As String = "/forms/publica/ingreso.aspx")
+    Public Sub Ingresar(ByVal p_int_usuario As Integer, Optional ByVal p_int_rol As Integer = 2, Optional ByVal p_str_ruta As String = "/forms/publica/ingreso.aspx", Optional ByVal p_str_empresa As String = "1")
         Abrir(p_str_ruta)
-        Enviar("txt_usuario", CStr(p_int_usuario), "txt_empresa", "1", "txt_rol", CStr(p_int_rol), "txt_licencia", "L1", "btn_ingresar")
+        Enviar("txt_usuario", CStr(p_int_usuario), "txt_empresa", p_str_empresa, "txt_rol", CStr(p_int_rol), "txt_licencia", "L1", "btn_ingresar")
     End Sub
 
 End Class
