@@ -6,7 +6,7 @@ Imports samm_web
 ''' servicios/srv/evaluacion.aspx?d=..&amp;e=..: la evaluación e del documento d (ids cifrados), para
 ''' una sola respuesta y sin ingreso.
 ''' </summary>
-Partial Class servicios_srv_evaluacion
+Partial Public Class servicios_srv_evaluacion
    Inherits FormularioASPX
 
    Protected WithEvents evaluacion As Global.samm_componentes.controles_doc_inc_evaluaciones

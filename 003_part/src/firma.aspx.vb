@@ -3,7 +3,7 @@ Imports samm_web
 ''' <summary>
 ''' forms/general/firma.aspx?con=N[&amp;er=clave]: registro de la firma del contacto N.
 ''' </summary>
-Partial Class forms_general_firma
+Partial Public Class forms_general_firma
    Inherits FormularioASPX
 
    Protected WithEvents Firma1 As Global.samm_componentes.servicios_reporte_Firma
