@@ -1,4 +1,6 @@
+Imports System.Configuration
 Imports System.IO
+Imports System.Net.Configuration
 Imports System.Net.Mail
 Imports samm_logica
 Imports samm_web
@@ -27,6 +29,13 @@ Public Class controles_ort_pop_correoReporte
                 l_msg.Body = web.f_str_textoDesdeArchivoRecurso("res_etiquetas_ort", "pop_correoReporte") & ": " & l_str_reporte
                 l_msg.Attachments.Add(New Attachment(New MemoryStream(web.f_by_reporte(l_int_id, l_str_reporte)), l_str_reporte & ".pdf", "application/pdf"))
                 Dim l_smtp As New SmtpClient()
+                ' Mono's SmtpClient takes only the network settings from mailSettings, so the delivery to a
+                ' folder (relative to the site) is applied here.
+                Dim l_cfg As SmtpSection = CType(ConfigurationManager.GetSection("system.net/mailSettings/smtp"), SmtpSection)
+                If l_cfg.DeliveryMethod = SmtpDeliveryMethod.SpecifiedPickupDirectory Then
+                    l_smtp.DeliveryMethod = l_cfg.DeliveryMethod
+                    l_smtp.PickupDirectoryLocation = Server.MapPath("~/" & l_cfg.SpecifiedPickupDirectory.PickupDirectoryLocation)
+                End If
                 l_smtp.Send(l_msg)
             End Using
         Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is SmtpException OrElse TypeOf ex Is ArgumentException
