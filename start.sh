@@ -25,12 +25,12 @@ http {
     root $root/site;
     index default.aspx;
     absolute_redirect off;
+    charset utf-8;
     location / { try_files \$uri \$uri/ =404; }
     location ~ \.(aspx|axd|ashx)\$ {
       fastcgi_pass 127.0.0.1:$fcgi;
       include /etc/nginx/fastcgi_params;
       fastcgi_param PATH_INFO "";
-      fastcgi_param SERVER_NAME \$host;
       fastcgi_param SCRIPT_FILENAME \$document_root\$fastcgi_script_name;
     }
   }

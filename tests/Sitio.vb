@@ -90,7 +90,6 @@ Public Class Navegador
         Respuesta = cliente.SendAsync(p_msg).Result
         Direccion = If(Respuesta.RequestMessage.RequestUri.ToString(), "")
         Pagina = WebUtility.HtmlDecode(Respuesta.Content.ReadAsStringAsync().Result)
-        IO.File.WriteAllText("/tmp/last.html", Pagina) 'DEBUG
         Return Pagina
     End Function
 
