@@ -36,6 +36,14 @@ Public Module Datos
     End Function
 
     ''' <summary>
+    ''' Picks evaluation p_int_evaluacion in the report page's selector, as its auto-postback does.
+    ''' </summary>
+    Public Function ElegirEvaluacion(ByVal p_nav As Navegador, ByVal p_int_evaluacion As Integer) As String
+        Const c_str_lista As String = "evaluacionOT$bus_evaluacion$ddl_valores"
+        Return p_nav.Enviar(c_str_lista, CStr(p_int_evaluacion), "__EVENTTARGET", c_str_lista)
+    End Function
+
+    ''' <summary>
     ''' A drawing as firma.js puts it in the hidden field.
     ''' </summary>
     Public ReadOnly Dibujo As String = "data:image/png;base64," & Convert.ToBase64String({137, 80, 78, 71, 13, 10, 26, 10, 1, 2, 3})

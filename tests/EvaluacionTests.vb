@@ -4,15 +4,10 @@ Imports Xunit
 Public Class EvaluacionTests
 
     Private ReadOnly sitio As Sitio
-    Private Const Lista As String = "evaluacionOT$bus_evaluacion$ddl_valores"
 
     Public Sub New(ByVal p_sitio As Sitio)
         sitio = p_sitio
     End Sub
-
-    Private Function Elegir(ByVal p_nav As Navegador, ByVal p_int_ot As Integer) As String
-        Return p_nav.Enviar(Lista, CStr(p_int_ot), "__EVENTTARGET", Lista)
-    End Function
 
     <Fact>
     Public Sub ElegirResponderYGuardarLaEvaluacionDeLaOT()
@@ -22,7 +17,7 @@ Public Class EvaluacionTests
         l_nav.Ingresar(2)
         l_nav.Abrir(Reporte(1002))
 
-        Dim l_str = Elegir(l_nav, 502)
+        Dim l_str = ElegirEvaluacion(l_nav, 502)
         Assert.Matches("1\. Calidad.*Alta.*Baja.*2\. Atencion.*Buena.*Mala", l_str.Replace(vbLf, " "))
         Assert.DoesNotContain("Retirada", l_str)
         Assert.DoesNotContain("Vieja", l_str)
@@ -46,7 +41,7 @@ Public Class EvaluacionTests
         Dim l_nav As New Navegador(sitio)
         l_nav.Ingresar(3)
         l_nav.Abrir(Reporte(1003))
-        Elegir(l_nav, 503)
+        ElegirEvaluacion(l_nav, 503)
 
         Dim l_str = l_nav.Enviar("evaluacionOT$dtlDatos$ctl00$rblOpciones", "50321", "evaluacionOT$btiAceptar")
 
@@ -62,13 +57,13 @@ Public Class EvaluacionTests
         Dim l_nav As New Navegador(sitio)
         l_nav.Ingresar(4)
         l_nav.Abrir(Reporte(1004))
-        Dim l_str = Elegir(l_nav, 504)
+        Dim l_str = ElegirEvaluacion(l_nav, 504)
         Assert.DoesNotContain("1. Calidad", l_str)
         Assert.DoesNotContain("btiAceptar", l_str)
 
         l_nav.Ingresar(5)
         l_nav.Abrir(Reporte(1004))
-        l_str = Elegir(l_nav, 504)
+        l_str = ElegirEvaluacion(l_nav, 504)
         Assert.Contains("1. Calidad", l_str)
         Assert.Contains("name=""evaluacionOT$btiAceptar"" id=""evaluacionOT_btiAceptar"" class=""aspNetDisabled""", l_str)
     End Sub
@@ -81,7 +76,7 @@ Public Class EvaluacionTests
         Dim l_nav As New Navegador(sitio)
         l_nav.Ingresar(6, p_str_empresa:="9")
         l_nav.Abrir(Reporte(1005))
-        Elegir(l_nav, 505)
+        ElegirEvaluacion(l_nav, 505)
 
         l_nav.Enviar("evaluacionOT$dtlDatos$ctl00$rblOpciones", "50521", "evaluacionOT$dtlDatos$ctl01$rblOpciones", "50511", "evaluacionOT$btiAceptar")
         Assert.Equal("0", sitio.Sql("SELECT count(*) FROM doc_documento_evaluacion WHERE id_documento=505"))

@@ -62,7 +62,7 @@ Public Class FirmaDibujadaTests
         Assert.Equal("0", sitio.Sql("SELECT count(*) FROM gen_firma WHERE idobjeto=1011"))
 
         l_nav.Abrir(Reporte(1011))
-        l_nav.Enviar("evaluacionOT$bus_evaluacion$ddl_valores", "511", "__EVENTTARGET", "evaluacionOT$bus_evaluacion$ddl_valores")
+        ElegirEvaluacion(l_nav, 511)
         l_str = l_nav.Enviar("evaluacionOT$dtlDatos$ctl00$rblOpciones", "51121", "evaluacionOT$dtlDatos$ctl01$rblOpciones", "51111", "evaluacionOT$btiAceptar")
         Assert.DoesNotContain("Debe diligenciar la evaluación", l_str)
         Assert.DoesNotMatch("name=""Firma1\$bti_guardar""[^>]*disabled", l_str)

@@ -18,7 +18,7 @@ Public Class PublicaYMovilTests
         Dim l_nav As New Navegador(sitio)
         l_nav.Ingresar(40)
         l_nav.Abrir(Reporte(1040))
-        Dim l_str = l_nav.Enviar("evaluacionOT$bus_evaluacion$ddl_valores", "540", "__EVENTTARGET", "evaluacionOT$bus_evaluacion$ddl_valores")
+        Dim l_str = ElegirEvaluacion(l_nav, 540)
         Dim l_str_enlace = Regex.Match(l_str, "<a href='([^']*/servicios/srv/evaluacion\.aspx\?d=[^']*)'>").Groups(1).Value
 
         Dim l_publico As New Navegador(sitio)
