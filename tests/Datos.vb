@@ -31,6 +31,16 @@ Public Module Datos
 
     Public ReadOnly TodosLosPermisos As String() = {"crearEvaluacion", "editarEvaluacion", "versolucionevaluacion"}
 
+    ''' <summary>
+    ''' A browser signed in as p_int_usuario (role 2) of company p_str_empresa, on page p_str_ruta.
+    ''' </summary>
+    Public Function AbrirComo(ByVal p_sitio As Sitio, ByVal p_int_usuario As Integer, ByVal p_str_ruta As String, Optional ByVal p_str_empresa As String = "1") As Navegador
+        Dim l_nav As New Navegador(p_sitio)
+        l_nav.Ingresar(p_int_usuario, p_str_empresa:=p_str_empresa)
+        l_nav.Abrir(p_str_ruta)
+        Return l_nav
+    End Function
+
     Public Function Reporte(ByVal p_int_reporte As Integer, Optional ByVal p_str_tabla As String = "ort_reporteTecnico") As String
         Return $"/forms/ort/ort_rep_indicador.aspx?id={p_int_reporte}&t={p_str_tabla}&r=rep_reporteTecnico"
     End Function

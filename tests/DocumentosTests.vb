@@ -18,9 +18,7 @@ Public Class DocumentosTests
         sitio.Sql($"INSERT INTO doc_documento (id, id_subtipoDocumento, id_estadoTipoDocumento, empresa) VALUES ({p_int_doc}, {p_int_doc}, {p_int_doc}1, '1');
             INSERT INTO gen_envioCorreo (envioCorreo_codigo, tabla, id_subtipodocumento, id_estadoTipoDocumento) VALUES ('7_cotizacion', 'doc_documento', {p_int_doc}, {p_int_doc}2);")
         If p_bol_permitido Then sitio.Sql($"INSERT INTO doc_reglaEstado (id_rol, id_estadoOrigen, id_estadoDestino) VALUES (2, {p_int_doc}1, {p_int_doc}2);")
-        Dim l_nav As New Navegador(sitio)
-        l_nav.Ingresar(30)
-        l_nav.Abrir(Reporte(p_int_doc, "doc_documento_cotizacion"))
+        Dim l_nav = AbrirComo(sitio, 30, Reporte(p_int_doc, "doc_documento_cotizacion"))
         Return l_nav
     End Function
 

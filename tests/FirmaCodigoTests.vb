@@ -37,9 +37,7 @@ Public Class FirmaCodigoTests
     Public Sub UnCodigoErradoYUnContactoInexistenteFallanSinGuardar()
         SembrarReporte(sitio, 1021, 521, False)
         sitio.Sql("INSERT INTO ter_contacto (id, id_tercero, nombre, codigoAcceso) VALUES (521, 521, 'Tomas', 'clave521');")
-        Dim l_nav As New Navegador(sitio)
-        l_nav.Ingresar(21)
-        l_nav.Abrir(Reporte(1021))
+        Dim l_nav = AbrirComo(sitio, 21, Reporte(1021))
 
         Assert.Contains("<span id=""Firma1_lbl_errorCodigo"" class=""mensaje"">Código de acceso no válido</span>", l_nav.Enviar("Firma1$txt_codigoUsuario", "otra", "Firma1$probarCodigo"))
         Assert.Equal("0", sitio.Sql("SELECT count(*) FROM gen_firma WHERE idobjeto=1021"))

@@ -17,9 +17,7 @@ Public Class FirmaDibujadaTests
     <Fact>
     Public Sub LaFirmaDibujadaSeGuardaYElPdfFirmadoQuedaEnDisco()
         SembrarReporte(sitio, 1010, 510, False)
-        Dim l_nav As New Navegador(sitio)
-        l_nav.Ingresar(10)
-        l_nav.Abrir(Reporte(1010))
+        Dim l_nav = AbrirComo(sitio, 10, Reporte(1010))
 
         Dim l_str = Firmar(l_nav, Dibujo)
 
@@ -38,9 +36,7 @@ Public Class FirmaDibujadaTests
     Public Sub ConDocumentoGeneradoSenaElPdfVaALaBaseDeDatos()
         SembrarReporte(sitio, 1012, 512, False)
         sitio.Sql("INSERT INTO gen_parametro (nombre, grupo, empresa, valor) VALUES ('general_documentoGeneradoSena', 'general', '8', '1');")
-        Dim l_nav As New Navegador(sitio)
-        l_nav.Ingresar(12, p_str_empresa:="8")
-        l_nav.Abrir(Reporte(1012))
+        Dim l_nav = AbrirComo(sitio, 12, Reporte(1012), "8")
 
         Firmar(l_nav, Dibujo)
 
@@ -71,9 +67,7 @@ Public Class FirmaDibujadaTests
     <Fact>
     Public Sub UnDibujoVacioOUnaTablaFueraDeArchivosNoGuardanNada()
         SembrarReporte(sitio, 1013, 513, False)
-        Dim l_nav As New Navegador(sitio)
-        l_nav.Ingresar(13)
-        l_nav.Abrir(Reporte(1013))
+        Dim l_nav = AbrirComo(sitio, 13, Reporte(1013))
         Assert.Contains("Firma1_firmaEscrita", Firmar(l_nav, ""))
         Assert.Equal("0", sitio.Sql("SELECT count(*) FROM gen_firma WHERE idobjeto=1013"))
 

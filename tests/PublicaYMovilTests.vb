@@ -15,9 +15,7 @@ Public Class PublicaYMovilTests
     Public Sub ElEnlacePublicoDeLaEvaluacionSeRespondeUnaSolaVezSinIngreso()
         SembrarReporte(sitio, 1040, 540)
         SembrarUsuario(sitio, 40, TodosLosPermisos)
-        Dim l_nav As New Navegador(sitio)
-        l_nav.Ingresar(40)
-        l_nav.Abrir(Reporte(1040))
+        Dim l_nav = AbrirComo(sitio, 40, Reporte(1040))
         Dim l_str = ElegirEvaluacion(l_nav, 540)
         Dim l_str_enlace = Regex.Match(l_str, "<a href='([^']*/servicios/srv/evaluacion\.aspx\?d=[^']*)'>").Groups(1).Value
 
