@@ -14,9 +14,11 @@
   <p><asp:Label ID="lbl_reportePublico" runat="server" /><a id="link_reportePublico" runat="server"></a></p>
   <p><asp:Label ID="lbl_ot" runat="server" /><asp:HyperLink ID="hyp_ot" runat="server" /><asp:Label ID="lbl_cmmOT" runat="server" /></p>
   <uc:firmarReporte ID="ort_firmarReporte1" runat="server" />
+  <asp:UpdatePanel ID="upd_firma" runat="server"><ContentTemplate>
   <uc:evaluaciones ID="evaluacionOT" runat="server" />
   <uc:Firma ID="Firma1" runat="server" />
   <uc:popup ID="popup1" runat="server" />
+  </ContentTemplate></asp:UpdatePanel>
 </form>
 </body>
 </html>

@@ -8,8 +8,8 @@
   <uc:busqueda ID="bus_evaluacion" runat="server" a_str_tabla="doc_evaluacion" a_str_campoTexto="evaluacion" />
   <table>
     <tr><td><asp:Label ID="Label2" runat="server" Text="Fecha" /></td><td><uc:fecha ID="fecFecha" runat="server" /></td></tr>
-    <tr><td><asp:Label ID="Label3" runat="server" Text="Persona encuestada" /></td>
-      <td id="td_personaEncuestada" runat="server"><asp:TextBox ID="txtPersonaEncuestada" runat="server" />
+    <tr><td id="td_personaEncuestada" runat="server"><asp:Label ID="Label3" runat="server" Text="Persona encuestada" />
+        <asp:TextBox ID="txtPersonaEncuestada" runat="server" />
         <asp:RequiredFieldValidator ID="rfv_personaEncuestada" runat="server" ControlToValidate="txtPersonaEncuestada" ErrorMessage="Persona encuestada" Text="*" /></td></tr>
   </table>
   <asp:DataList ID="dtlDatos" runat="server">
