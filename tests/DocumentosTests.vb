@@ -40,10 +40,15 @@ Public Class DocumentosTests
         Assert.Contains("<h3><span id=""popup1_lbl_titulo"">Enviar reporte por correo</span></h3>", l_str)
         Assert.Equal("5311", sitio.Sql("SELECT id_estadoTipoDocumento FROM doc_documento WHERE id=531"))
 
+        Dim l_str_carpeta = Path.Combine(Sitio.Carpeta, "App_Data/correo")
+        Assert.Contains("Faltan campos obligatorios por diligenciar.", l_nav.Enviar("popup1$ctl_popup$txt_correos", "", "popup1$ctl_popup$btn_enviar"))
+        Assert.False(Directory.Exists(l_str_carpeta) AndAlso Directory.GetFiles(l_str_carpeta).Length > 0)
+        Assert.Equal("5311", sitio.Sql("SELECT id_estadoTipoDocumento FROM doc_documento WHERE id=531"))
+
         l_nav.Enviar("popup1$ctl_popup$txt_correos", "ana@ejemplo.co; luis@ejemplo.co", "popup1$ctl_popup$btn_enviar")
 
         Assert.DoesNotContain("popup1_lbl_titulo", l_nav.Pagina)
-        Dim l_str_correo = File.ReadAllText(Assert.Single(Directory.GetFiles(Path.Combine(Sitio.Carpeta, "App_Data/correo"))))
+        Dim l_str_correo = File.ReadAllText(Assert.Single(Directory.GetFiles(l_str_carpeta)))
         Assert.Contains("ana@ejemplo.co", l_str_correo)
         Assert.Contains("luis@ejemplo.co", l_str_correo)
         Assert.Contains("application/pdf; name=rep_reporteTecnico.pdf", l_str_correo)

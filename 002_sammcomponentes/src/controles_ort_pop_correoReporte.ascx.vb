@@ -25,6 +25,10 @@ Public Class controles_ort_pop_correoReporte
                 For Each l_str_correo As String In txt_correos.Text.Split({";"c, ","c}, StringSplitOptions.RemoveEmptyEntries)
                     l_msg.To.Add(l_str_correo.Trim())
                 Next
+                If l_msg.To.Count = 0 Then
+                    lbl_mensaje.Text = web.f_str_textoDesdeArchivoRecurso("res_mensajes", "camposObligatorios")
+                    Return
+                End If
                 l_msg.Subject = l_str_reporte
                 l_msg.Body = web.f_str_textoDesdeArchivoRecurso("res_etiquetas_ort", "pop_correoReporte") & ": " & l_str_reporte
                 l_msg.Attachments.Add(New Attachment(New MemoryStream(web.f_by_reporte(l_int_id, l_str_reporte)), l_str_reporte & ".pdf", "application/pdf"))
