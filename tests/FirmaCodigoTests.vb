@@ -16,7 +16,8 @@ Public Class FirmaCodigoTests
 
     <Fact>
     Public Sub ElContactoRegistraSuFirmaYFirmaElReporteConSuCodigo()
-        SembrarReporte(sitio, 1020, 520, False)
+        SembrarReporte(sitio, 1020, 520)
+        SembrarUsuario(sitio, 20, TodosLosPermisos)
         sitio.Sql("INSERT INTO ter_contacto (id, id_tercero, nombre) VALUES (520, 520, 'Rosa');")
         Dim l_nav As New Navegador(sitio)
         l_nav.Ingresar(20)
@@ -28,6 +29,12 @@ Public Class FirmaCodigoTests
         Dim l_str = l_nav.Abrir(Reporte(1020))
         Assert.Contains("Firma1_firmaCodigo", l_str)
         Assert.DoesNotContain("Firma1_firmaEscrita", l_str)
+        Assert.Matches("name=""Firma1\$probarCodigo""[^>]*disabled=""disabled""", l_str)
+        Assert.Contains("Debe diligenciar la evaluación de la OT antes de firmar.", l_nav.Enviar("Firma1$txt_codigoUsuario", "clave520", "Firma1$probarCodigo"))
+        Assert.Equal("0", sitio.Sql("SELECT count(*) FROM gen_firma WHERE idobjeto=1020"))
+
+        ElegirEvaluacion(l_nav, 520)
+        l_nav.Enviar("evaluacionOT$dtlDatos$ctl00$rblOpciones", "52021", "evaluacionOT$dtlDatos$ctl01$rblOpciones", "52011", "evaluacionOT$btiAceptar")
         l_str = l_nav.Enviar("Firma1$txt_codigoUsuario", "clave520", "Firma1$probarCodigo")
         Assert.DoesNotContain("Firma1_firmaCodigo", l_str)
         Assert.Equal("520|1", sitio.Sql("SELECT id_contacto||'|'||(firma=(SELECT firma FROM gen_firma WHERE tabla='ter_contacto' AND idobjeto=520)) FROM gen_firma WHERE tabla='ort_reporteTecnico' AND idobjeto=1020"))

@@ -175,6 +175,11 @@ Partial Class servicios_reporte_Firma
     End Sub
     Protected Sub bti_probarCodigo_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles probarCodigo.Click
         Dim t_str_respuesta As String = ""
+        ' The evaluation rule gates code signing as it gates the drawn signature.
+        If Not f_bol_puedeGuardarPorEvaluacion() Then
+            s_mostrarEvaluacionPendiente()
+            Return
+        End If
 
         ' Code signing sends the access code and no image. The reply is read as "code|message".
         t_str_respuesta = t_obj_objeto.f_str_firmarObjeto(CInt(a_dic_keyParametros("id")), a_dic_keyParametros("t"), txt_codigoUsuario.Text, Nothing)
@@ -466,6 +471,7 @@ Partial Class servicios_reporte_Firma
     Public Sub s_actualizarEstadoRequisitoEvaluacion()
         Dim t_bol_puedeGuardar As Boolean = f_bol_puedeGuardarPorEvaluacion()
         bti_guardar.Enabled = a_bol_habilitaFirmaDibujada AndAlso t_bol_puedeGuardar
+        probarCodigo.Enabled = t_bol_puedeGuardar
         If Not t_bol_puedeGuardar Then
             s_mostrarEvaluacionPendiente()
         Else

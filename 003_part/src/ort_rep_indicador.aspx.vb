@@ -24,7 +24,7 @@ Partial Class forms_ort_rep_indicador
       Dim l_str_archivo As String
       Dim l_by_pdf As Byte()
       l_str_resultado = ""
-      l_str_archivo = samcore.Aplicacion.f_str_textoRecurso("res_etiquetas_gen", "firma") & "_" & Now.ToString("ddMMyyyyhhmm") & ".pdf"
+      l_str_archivo = samcore.Aplicacion.f_str_textoRecurso("res_etiquetas_gen", "firma") & "_" & Now.ToString("ddMMyyyyHHmm") & ".pdf"
 
 
       'Salvar firma en la base de datos 

@@ -440,6 +440,9 @@ fin:
                 ' Marca que se acaba de guardar una evaluación para que
                 ' bus_evaluacion_seleccionar pueda detectar este estado.
                 a_bol_evaluacionGuardadaEnCarga = True
+                ' Marked before the single-answer lock below, which must keep the answered lists
+                ' and the save button disabled.
+                s_marcarGrilla()
                 ' Read again after saving: in a single-answer survey the first save locks the
                 ' form, including the observations and the answered lists.
                 Dim _dtt_resultados As DataTable = doc_documento_evaluacion.f_dttdoc_documento_evaluaciones("id_documento=" & a_int_idRegistro & _
@@ -453,7 +456,6 @@ fin:
                     ' The record now exists, so further saves depend on the edit permission.
                     btiAceptar.Enabled = a_bol_editarEvaluacion
                 End If
-                s_marcarGrilla()
                 lbl_mensaje.Text = web.f_str_textoDesdeArchivoRecurso("res_mensajes", "actualizacionSatisfactoria")
 
                 ' Raised only after a successful save.
