@@ -1,5 +1,5 @@
 #!/usr/bin/env bash
-# Starts the built site (site/, from `dotnet build 003_part/src/App.vbproj`) on 127.0.0.1:PORT:
+# Starts the built site (site/, from `dotnet build App/App.vbproj`) on 127.0.0.1:PORT:
 # Mono's ASP.NET (fastcgi-mono-server4) behind nginx. Creates the database from
 # capadatos/schema.sql when it is missing. Runs until stopped (Ctrl+C).
 set -eu
