@@ -20,7 +20,6 @@ Partial Class forms_ort_rep_indicador
    Private Function f_str_guardarregistrofirma(ByVal p_int_id As Integer) As String
       Dim l_str_resultado As String
       Dim l_str_documentoGeneradoSena As String = samm_logica.Aplicacion.f_str_parametroGeneral(enu_config.general_documentoGeneradoSena.ToString(), "general", web.f_str_empresaActual())
-      Dim l_str_rutaArchivo As String
       Dim l_str_archivo As String
       Dim l_by_pdf As Byte()
       l_str_resultado = ""
@@ -73,7 +72,7 @@ Partial Class forms_ort_rep_indicador
          ' minute.
          l_fileStream = New FileStream(l_str_fullPath, FileMode.Create)
 
-         l_fileStream.Write(l_by_pdf, 0, Convert.ToInt32(l_by_pdf.Length))
+         l_fileStream.Write(l_by_pdf, 0, l_by_pdf.Length)
 
          l_fileStream.Close()
 
@@ -183,7 +182,7 @@ Partial Class forms_ort_rep_indicador
 
       Dim dtt_programaciones As DataTable
       ' If several schedules match, the lowest work-order id is taken.
-      dtt_programaciones = ort_programacion.f_dttort_programaciones("id_reporteTecnico=" & CStr(CInt(Request.QueryString("id"))) & " and [id_documento.ot]>0", "[id_documento.ot]", "top 1 [id_documento.ot]", web.f_str_empresaActual("ort_programacion"))
+      dtt_programaciones = ort_programacion.f_dttort_programaciones("id_reporteTecnico=" & CInt(Request.QueryString("id")) & " and [id_documento.ot]>0", "[id_documento.ot]", "top 1 [id_documento.ot]", web.f_str_empresaActual("ort_programacion"))
 
       If dtt_programaciones.Rows.Count = 0 Then
          Return 0
@@ -198,7 +197,7 @@ Partial Class forms_ort_rep_indicador
       End If
 
       Dim dtt_firmas As DataTable
-      dtt_firmas = gen_firma.f_dttgen_firmas("idobjeto=" & CStr(CInt(Request.QueryString("id"))) & " and tabla='" & Request.QueryString("t") & "'", "", "id", web.f_str_empresaActual())
+      dtt_firmas = gen_firma.f_dttgen_firmas("idobjeto=" & CInt(Request.QueryString("id")) & " and tabla='" & Request.QueryString("t") & "'", "", "id", web.f_str_empresaActual())
 
       Return dtt_firmas.Rows.Count > 0
    End Function
@@ -257,14 +256,14 @@ Partial Class forms_ort_rep_indicador
       End If
 
       Dim dtt_programaciones As DataTable
-      dtt_programaciones = ort_programacion.f_dttort_programaciones("id_reporteTecnico=" & CStr(CInt(Request.QueryString("id"))) & " and [id_documento.ot]>0", "[id_documento.ot]", "top 1 [id_documento.ot],[doc_documento_ot_documento_numero],[doc_documento_ot_prefijo]", web.f_str_empresaActual("ort_programacion"))
+      dtt_programaciones = ort_programacion.f_dttort_programaciones("id_reporteTecnico=" & CInt(Request.QueryString("id")) & " and [id_documento.ot]>0", "[id_documento.ot]", "top 1 [id_documento.ot],[doc_documento_ot_documento_numero],[doc_documento_ot_prefijo]", web.f_str_empresaActual("ort_programacion"))
 
       Dim l_str_sitioSammNew As String = f_str_sitioSammNew()
 
       ' The work-order link needs both a work order and a known other site. Otherwise the OT
       ' controls stay hidden.
       If dtt_programaciones.Rows.Count > 0 AndAlso l_str_sitioSammNew <> "" Then
-         Dim dtt_documento As DataTable = doc_documento.f_dttdoc_documentos("active = 1 and id=" & CStr(CInt(dtt_programaciones.Rows(0)("id_documento.ot"))), "", "", web.f_str_empresaActual())
+         Dim dtt_documento As DataTable = doc_documento.f_dttdoc_documentos("active = 1 and id=" & CInt(dtt_programaciones.Rows(0)("id_documento.ot")), "", "", web.f_str_empresaActual())
 
          lbl_ot.Text = web.f_str_textoDesdeArchivoRecurso("res_metadata", "doc_documento_ot_documento_ot") & ": "
          lbl_ot.Visible = True

@@ -207,7 +207,7 @@ Partial Class controles_doc_inc_evaluaciones
 
         End If
 
-        If (a_int_ValorSeleccionado <> 0 Or a_int_ValorSeleccionado <> 0) And a_int_encuestaUnica = 1 Then
+        If a_int_ValorSeleccionado <> 0 And a_int_encuestaUnica = 1 Then
             bus_evaluacion.ValorSeleccionado = a_int_ValorSeleccionado
             bus_evaluacion.Visible = False
             lbl_check.Visible = False
@@ -394,7 +394,7 @@ fin:
 
         '' Antepone el número de orden a cada pregunta.
         For Each _dtr_pregunta In _dtt_preguntas.Rows
-            _dtr_pregunta.Item("pregunta") = "" & CStr(_int_cont) & ". " & _dtr_pregunta.Item("pregunta")
+            _dtr_pregunta.Item("pregunta") = _int_cont & ". " & _dtr_pregunta.Item("pregunta")
             _int_cont += 1
         Next
 
@@ -687,7 +687,7 @@ fin:
             a_bol_creaEvaluacion = Not a_bol_soloLectura
             a_bol_editarEvaluacion = Not a_bol_soloLectura
             a_bol_verResultados = True
-        ElseIf Not Me.Page.AppRelativeVirtualPath.ToString.Contains("servicios/srv/evaluacion.aspx") Then
+        ElseIf Not Me.Page.AppRelativeVirtualPath.Contains("servicios/srv/evaluacion.aspx") Then
             Dim _int_perfil As Integer = New capadatos.samm_datos.seg_usuario(f_int_usuarioActual(), -1).a_int_id_perfil
             Dim _seguridad As New Seguridad
             _seguridad.s_setPermisos(_int_perfil)

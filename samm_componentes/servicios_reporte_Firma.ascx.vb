@@ -237,19 +237,17 @@ Partial Class servicios_reporte_Firma
     End Function
 
     Private Sub s_cambiarEstado()
-        Dim t_str_respuesta As String = ""
-
         ' Only quotation and requisition documents change status. Other tables do nothing here.
         If a_dic_keyParametros.Item("t") = "doc_documento_cotizacion" Then
             Dim t_int_idDocumento As Integer = CInt(a_dic_keyParametros("id"))
             Dim t_obj_documento As New capadatos.samm_datos.doc_documento(t_int_idDocumento, a_int_idUsuarioActual)
             Dim t_obj_logica As Documento = New Documento()
-            t_str_respuesta = t_obj_logica.f_str_cambiarEstadoDocumento(t_obj_documento, a_int_idEstadoACambiar, a_str_empresaActual, web.f_str_licencia(), a_int_idUsuarioActual, a_str_empresaActual, a_str_empresaActual, False, "", Nothing, True, Nothing, Nothing, Nothing, True)
+            t_obj_logica.f_str_cambiarEstadoDocumento(t_obj_documento, a_int_idEstadoACambiar, a_str_empresaActual, web.f_str_licencia(), a_int_idUsuarioActual, a_str_empresaActual, a_str_empresaActual, False, "", Nothing, True, Nothing, Nothing, Nothing, True)
         ElseIf a_dic_keyParametros.Item("t") = "doc_documento_requisicion" Then
             Dim t_int_idDocumento As Integer = CInt(a_dic_keyParametros("id"))
             Dim t_obj_documento As New capadatos.samm_datos.doc_documento(t_int_idDocumento, a_int_idUsuarioActual)
             Dim t_obj_logica As Documento = New Documento()
-            t_str_respuesta = t_obj_logica.f_str_cambiarEstadoDocumento(t_obj_documento, a_int_idEstadoACambiar, a_str_empresaActual, web.f_str_licencia(), a_int_idUsuarioActual, a_str_empresaActual, a_str_empresaActual, False, "", Nothing, True, Nothing, Nothing, Nothing, True)
+            t_obj_logica.f_str_cambiarEstadoDocumento(t_obj_documento, a_int_idEstadoACambiar, a_str_empresaActual, web.f_str_licencia(), a_int_idUsuarioActual, a_str_empresaActual, a_str_empresaActual, False, "", Nothing, True, Nothing, Nothing, Nothing, True)
         End If
     End Sub
 
@@ -394,7 +392,7 @@ Partial Class servicios_reporte_Firma
         txt_codigoUsuario.TextMode = TextBoxMode.Password
         lbl_errorCodigo.Visible = False
 
-        If a_dic_keyParametros.Item("t").ToString.ToLower = "ort_reportetecnico" Then
+        If a_dic_keyParametros.Item("t").ToLower = "ort_reportetecnico" Then
             'Si el reporte tiene varias ot se toma solo la primera que tenga algun usuario con codigo de acceso
             Dim t_str_idsOT As String = samcore.Miscelanea.f_str_campoToComas(capadatos.samm_datos.ort_programacion.f_dttort_programaciones("id_reportetecnico=" & CInt(a_dic_keyParametros.Item("id")), "", "[id_documento.ot] as 'ot'", ""), "ot")
             Dim t_arr_ot() As String = t_str_idsOT.Split(","c)
@@ -420,7 +418,6 @@ Partial Class servicios_reporte_Firma
         End If
         bti_guardar.Focus()
 
-        Dim t_int_correoID As Integer
         Dim t_dtt_correos As DataTable
         Dim t_obj_documento As capadatos.samm_datos.doc_documento_cotizacion
 
@@ -452,7 +449,6 @@ Partial Class servicios_reporte_Firma
         ' The email checkboxes appear only when an email configuration exists.
         If t_dtt_correos.Rows.Count > 0 Then
 
-            t_int_correoID = CInt(t_dtt_correos.Rows(0)("id"))
             chk_envioCorreo.Text = web.f_str_textoDesdeArchivoRecurso("res_botones", "check_correo_reporte")
             chk_envioCorreo.Visible = True
 
@@ -512,21 +508,16 @@ Partial Class servicios_reporte_Firma
     End Sub
     Private Function f_by_obtenerFirma() As Byte()
         Dim t_str_imagenBase64 As String = hdd_image.Value
-        Dim t_by_arrayFirma As Byte() = Nothing
         ' Expects a data URL such as "data:image/...;base64,DATA". The marker is matched
         ' case-insensitively, and with no marker the method returns Nothing.
         If (t_str_imagenBase64 = "") OrElse Split(t_str_imagenBase64, "base64,", , CompareMethod.Text).Length <= 1 Then Return Nothing
         t_str_imagenBase64 = Split(t_str_imagenBase64, "base64,", , CompareMethod.Text)(1)
-        Dim t_by_array() As Byte = System.Text.Encoding.UTF8.GetBytes(t_str_imagenBase64)
-        Dim t_str_dirFirma As String = System.Web.HttpContext.Current.Server.MapPath("../../archivos/temp/firma.jpg")
-
         If (System.IO.Directory.Exists(Server.MapPath("../../archivos/temp")) = False) Then
             Directory.CreateDirectory(Server.MapPath("../../archivos/temp"))
         End If
 
         ' Text that is not valid Base64 makes FromBase64String throw a FormatException.
-        t_by_arrayFirma = System.Convert.FromBase64String(t_str_imagenBase64)
-        Return t_by_arrayFirma
+        Return System.Convert.FromBase64String(t_str_imagenBase64)
     End Function
 
 #End Region
