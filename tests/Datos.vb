@@ -54,6 +54,15 @@ Public Module Datos
     End Function
 
     ''' <summary>
+    ''' Picks the evaluation of work order p_int_ot (see SembrarReporte), answers both questions and
+    ''' presses Aceptar.
+    ''' </summary>
+    Public Function ResponderEvaluacion(ByVal p_nav As Navegador, ByVal p_int_ot As Integer) As String
+        ElegirEvaluacion(p_nav, p_int_ot)
+        Return p_nav.Enviar("evaluacionOT$dtlDatos$ctl00$rblOpciones", p_int_ot & "21", "evaluacionOT$dtlDatos$ctl01$rblOpciones", p_int_ot & "11", "evaluacionOT$btiAceptar")
+    End Function
+
+    ''' <summary>
     ''' A drawing as firma.js puts it in the hidden field.
     ''' </summary>
     Public ReadOnly Dibujo As String = "data:image/png;base64," & Convert.ToBase64String({137, 80, 78, 71, 13, 10, 26, 10, 1, 2, 3})

@@ -68,9 +68,8 @@ Public Class EvaluacionTests
         SembrarUsuario(sitio, 6, TodosLosPermisos)
         sitio.Sql("INSERT INTO gen_parametro (nombre, grupo, empresa, valor) VALUES ('evaluacion_personaEncuestadaRequerida', 'evaluacion', '9', '1');")
         Dim l_nav = AbrirComo(sitio, 6, Reporte(1005), "9")
-        ElegirEvaluacion(l_nav, 505)
 
-        l_nav.Enviar("evaluacionOT$dtlDatos$ctl00$rblOpciones", "50521", "evaluacionOT$dtlDatos$ctl01$rblOpciones", "50511", "evaluacionOT$btiAceptar")
+        ResponderEvaluacion(l_nav, 505)
         Assert.Equal("0", sitio.Sql("SELECT count(*) FROM doc_documento_evaluacion WHERE id_documento=505"))
         l_nav.Enviar("evaluacionOT$txtPersonaEncuestada", "Luisa", "evaluacionOT$btiAceptar")
         Assert.Equal("Luisa", sitio.Sql("SELECT personaEncuestada FROM doc_documento_evaluacion WHERE id_documento=505"))

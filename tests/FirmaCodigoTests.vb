@@ -33,8 +33,7 @@ Public Class FirmaCodigoTests
         Assert.Contains("Debe diligenciar la evaluación de la OT antes de firmar.", l_nav.Enviar("Firma1$txt_codigoUsuario", "clave520", "Firma1$probarCodigo"))
         Assert.Equal("0", sitio.Sql("SELECT count(*) FROM gen_firma WHERE idobjeto=1020"))
 
-        ElegirEvaluacion(l_nav, 520)
-        l_nav.Enviar("evaluacionOT$dtlDatos$ctl00$rblOpciones", "52021", "evaluacionOT$dtlDatos$ctl01$rblOpciones", "52011", "evaluacionOT$btiAceptar")
+        ResponderEvaluacion(l_nav, 520)
         l_str = l_nav.Enviar("Firma1$txt_codigoUsuario", "clave520", "Firma1$probarCodigo")
         Assert.DoesNotContain("Firma1_firmaCodigo", l_str)
         Assert.Equal("520|1", sitio.Sql("SELECT id_contacto||'|'||(firma=(SELECT firma FROM gen_firma WHERE tabla='ter_contacto' AND idobjeto=520)) FROM gen_firma WHERE tabla='ort_reporteTecnico' AND idobjeto=1020"))

@@ -58,8 +58,7 @@ Public Class FirmaDibujadaTests
         Assert.Equal("0", sitio.Sql("SELECT count(*) FROM gen_firma WHERE idobjeto=1011"))
 
         l_nav.Abrir(Reporte(1011))
-        ElegirEvaluacion(l_nav, 511)
-        l_str = l_nav.Enviar("evaluacionOT$dtlDatos$ctl00$rblOpciones", "51121", "evaluacionOT$dtlDatos$ctl01$rblOpciones", "51111", "evaluacionOT$btiAceptar")
+        l_str = ResponderEvaluacion(l_nav, 511)
         Assert.DoesNotContain("Debe diligenciar la evaluación", l_str)
         Assert.DoesNotMatch("name=""Firma1\$bti_guardar""[^>]*disabled", l_str)
     End Sub
